@@ -90,6 +90,8 @@ Partial Class MailItemWrapper
 
         MyBase.New(inspector)
 
+        Item = inspector.CurrentItem
+
         m_Collection = New IxratroDocCollection
 
         ' Both values are copied from the add-in when the wrapper is created. Later changes to the
@@ -401,6 +403,18 @@ Partial Class MailItemWrapper
 
         End If
 
+
+    End Sub
+
+    Public Sub ActivateAutoConvert()
+
+        AutoConvert = True
+
+    End Sub
+
+    Public Sub DeActivateAutoConvert()
+
+        AutoConvert = False
 
     End Sub
 

@@ -5,11 +5,11 @@ Imports Outlook = Microsoft.Office.Interop.Outlook
 ''' </summary>
 Public Class TaskInfo
     Public doc As Outlook.Attachment
-    Public auth_data As authItem
+    Public auth_data As IxratroAuthItem
     Public upload_rep As uploadRepository
 
     'Constructor
-    Sub New(ByVal auth_data_tup As authItem, ByVal doc_tup As Outlook.Attachment,
+    Sub New(ByVal auth_data_tup As IxratroAuthItem, ByVal doc_tup As Outlook.Attachment,
             ByVal upload_rep_tup As uploadRepository)
         Me.doc = doc_tup
         Me.auth_data = auth_data_tup

@@ -72,11 +72,74 @@ Public Class uploadMsgBase
 End Class
 
 
+''' <summary>
+''' The add-in's uploader: sends the queued files to the service one after the other on a worker
+''' thread, keeping bytesUploaded current, while progressBar runs.
+''' </summary>
 Public Class UploadQueue
     ''' <summary>
     ''' Shared, so the whole add-in has one counter rather than one per queue.
     ''' </summary>
     Private Shared requestCounter As Integer
+    Private m_queue As New Queue(Of IxratroAsyncUploadObject)
+    Private m_isRunning As Boolean = False
+
+    Public Sub add(ByVal IxratroAUO As IxratroAsyncUploadObject)
+        SyncLock m_queue
+            m_queue.Enqueue(IxratroAUO)
+        End SyncLock
+    End Sub
+
+    Public Sub start()
+        SyncLock m_queue
+            If m_isRunning Then Exit Sub
+            m_isRunning = True
+        End SyncLock
+        Globals.ThisAddIn.progressBar.start()
+        System.Threading.ThreadPool.QueueUserWorkItem(AddressOf run)
+    End Sub
+
+    Private Sub run(ByVal state As Object)
+        Do
+            Dim IxratroAUO As IxratroAsyncUploadObject
+            SyncLock m_queue
+                If m_queue.Count = 0 Then
+                    m_isRunning = False
+                    Globals.ThisAddIn.progressBar.halt()
+                    Exit Sub
+                End If
+                IxratroAUO = m_queue.Dequeue()
+            End SyncLock
+            upload(IxratroAUO)
+        Loop
+    End Sub
+
+    ''' <summary>
+    ''' The file gets the id that the service answers with; any failure marks it failed.
+    ''' </summary>
+    Private Sub upload(ByVal IxratroAUO As IxratroAsyncUploadObject)
+        Try
+            requestCounter += 1
+            Dim request As Net.HttpWebRequest = IxratroHelper.createRequest("upload?name=" & Uri.EscapeDataString(IxratroAUO.file.name), My.Settings.uplTimeout)
+            request.Method = "POST"
+            request.AllowWriteStreamBuffering = False
+            request.ContentLength = IxratroAUO.bytesSize
+            Using input As IO.FileStream = IO.File.OpenRead(IxratroAUO.path), output As IO.Stream = request.GetRequestStream()
+                Dim buffer(65535) As Byte
+                Dim count As Integer = input.Read(buffer, 0, buffer.Length)
+                While count > 0
+                    output.Write(buffer, 0, count)
+                    IxratroAUO.bytesUploaded += count
+                    count = input.Read(buffer, 0, buffer.Length)
+                End While
+            End Using
+            Dim answer As uploadMsgBase = IxratroHelper.readAnswer(Of uploadMsgBase)(request)
+            IxratroAUO.status = IxratroEnums.GTransferStatus.finished
+            IxratroAUO.file.id = answer.data(0).id
+        Catch ex As Exception
+            IxratroAUO.status = IxratroEnums.GTransferStatus.failed
+        End Try
+    End Sub
 End Class
 
 '##### Structure encapsulating object representing upload target (remote storage path)
