@@ -20,7 +20,7 @@ Public Class vAttachments
         End Get
     End Property
 
-    ReadOnly Property pAttachments() As Outlook.MailItem
+    ReadOnly Property pAttachments() As Outlook.Attachments
         Get
             Return m_Parent.Attachments
         End Get
