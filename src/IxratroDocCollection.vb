@@ -216,7 +216,7 @@ Public Class IxratroDocCollection
         If Not Collection.First().Value.mailItem.BodyFormat = Outlook.OlBodyFormat.olFormatHTML Then
             Dim textTail As String = "__________________________________________"
             Dim newLine As String = New Text.StringBuilder().AppendLine().ToString
-            Collection.First.Value.mailItem.HTMLBody = textTail + newLine + Collection.First.Value.mailItem.HTMLBody
+            Collection.First.Value.mailItem.Body = textTail + newLine + Collection.First.Value.mailItem.Body
         End If
 
         ' Each file line is prepended in turn, so the lines appear in reverse enumeration order.
@@ -236,7 +236,7 @@ Public Class IxratroDocCollection
 
             Collection.First.Value.mailItem.HTMLBody = header + "<div style='background-color : transparent'><table  cellspacing=""0"" cellpadding=""0"" border=""0""><tr><td width=""32""></td><td> " + My.Resources.IxratroRessources.mailMsg1 + " " + expirationDate.ToShortDateString + " " + My.Resources.IxratroRessources.mailMsg4 + "<a href=" + link + ">" + My.Resources.IxratroRessources.mailMsg5 + " </a></td></tr></table> </div>" + Collection.First.Value.mailItem.HTMLBody
         Else
-            Collection.First.Value.mailItem.Body = My.Resources.IxratroRessources.mailMsg1 + " " + Collection.First.Value.mailItem.HTMLBody
+            Collection.First.Value.mailItem.Body = My.Resources.IxratroRessources.mailMsg1 + " " + Collection.First.Value.mailItem.Body
 
         End If
 
