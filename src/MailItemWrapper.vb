@@ -198,7 +198,7 @@ Partial Class MailItemWrapper
 
                 Catch ex As Exception
 
-                    MessageBox.Show("Cannot display the document: " & filename.Substring(filename.LastIndexOf("\"c)) & _
+                    MessageBox.Show("Cannot display the document: " & filename.Substring(filename.LastIndexOf(IO.Path.DirectorySeparatorChar)) & _
                                     ". You may not have permission to read the file, or it may be corrupt." & vbLf & vbLf & _
                                     "Reported error: " & ex.Message)
 
@@ -319,7 +319,7 @@ Partial Class MailItemWrapper
 
                 Catch ex As Exception
 
-                    MessageBox.Show("Cannot display the document: " & filename.Substring(filename.LastIndexOf("\"c)) & _
+                    MessageBox.Show("Cannot display the document: " & filename.Substring(filename.LastIndexOf(IO.Path.DirectorySeparatorChar)) & _
                                     ". You may not have permission to read the file, or it may be corrupt." & vbLf & vbLf & _
                                     "Reported error: " & ex.Message)
 
@@ -373,7 +373,7 @@ Partial Class MailItemWrapper
 
                 Catch ex As Exception
 
-                    MessageBox.Show("Cannot display the document: " & filename.Substring(filename.LastIndexOf("\"c)) & _
+                    MessageBox.Show("Cannot display the document: " & filename.Substring(filename.LastIndexOf(IO.Path.DirectorySeparatorChar)) & _
                                     ". You may not have permission to read the file, or it may be corrupt." & vbLf & vbLf & _
                                     "Reported error: " & ex.Message)
 
