@@ -1,0 +1,51 @@
+Imports System.Net
+
+Public Class ValidityTests
+    <Fact>
+    Public Sub ValidityTakesDaysForTheNextLinksAndRefusesText()
+        SignIn()
+        Run("open bob@example.org | Validity | Hello | html | " & NewFile("short.txt", 10))
+        Dim ribbon As MyRibbon = Host.Ribbon
+        Dim control As New RibbonControl("editValidity", Host.Window)
+        OnUi(Sub() ribbon.OnValidityChange(control, "3")).Wait()
+        Assert.Equal(259200UI, Globals.ThisAddIn.getWrapperFromInspector(Host.Window).validity)
+        Assert.Equal("3", ribbon.GetTextValidity(control))
+
+        Dim change As Task(Of String) = OnUi(Sub() ribbon.OnValidityChange(control, "soon"))
+        WaitWindow("Please enter a number.")
+        Run("press OK")
+        change.Wait()
+        Assert.Equal("3", ribbon.GetTextValidity(control))
+
+        ' No day at all: the links are already expired at the service.
+        OnUi(Sub() ribbon.OnValidityChange(control, "0")).Wait()
+        Run("click BtnConvert")
+        Dim mail = WaitSent("Validity")
+        Assert.Contains("available until " & Now.ToShortDateString(), mail.HTMLBody)
+        Dim link As String = Text.RegularExpressions.Regex.Match(mail.HTMLBody, "<a href=(\S+)>short.txt \[").Groups(1).Value
+        Dim refused = Assert.Throws(Of WebException)(Function() Fetch(link))
+        Assert.Equal(HttpStatusCode.Gone, CType(refused.Response, HttpWebResponse).StatusCode)
+    End Sub
+
+    <Fact>
+    Public Sub ConvertAttachmentsSendsTheMailWithLinksValidOneHour()
+        SignIn()
+        Dim a As String = NewFile("hour.txt", 70)
+        Run("open bob@example.org | One hour | Hello | html | " & a)
+        OnUi(Sub() Globals.ThisAddIn.getWrapperFromInspector(Host.Window).convertAttachments()).Wait()
+        Dim mail = WaitSent("One hour")
+        Dim link As String = Text.RegularExpressions.Regex.Match(mail.HTMLBody, "<a href=(\S+)>hour.txt \[").Groups(1).Value
+        Assert.Equal(IO.File.ReadAllBytes(a), Fetch(link))
+        Assert.DoesNotContain("hour.txt", AttachmentNames(mail))
+    End Sub
+
+    <Fact>
+    Public Sub TheTestButtonShowsTheCurrentUsersAddress()
+        Run("open")
+        Dim ribbon As MyRibbon = Host.Ribbon
+        Dim click As Task(Of String) = OnUi(Sub() ribbon.OnBtnTestClick(New RibbonControl("BtnTest", Host.Window)))
+        WaitWindow("me@example.org")
+        Run("press OK")
+        click.Wait()
+    End Sub
+End Class
