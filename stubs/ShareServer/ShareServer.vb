@@ -62,26 +62,29 @@ Public Class ShareServer
         End While
     End Sub
 
+    ''' <summary>
+    ''' The request's body is read and a file is sent outside the lock, so a slow client holds up
+    ''' no other.
+    ''' </summary>
     Private Sub answer(ByVal context As HttpListenerContext)
         Dim request As HttpListenerRequest = context.Request
         Dim path As String() = request.Url.AbsolutePath.Trim("/"c).Split("/"c)
+        Dim body As New MemoryStream()
         Dim result As Object = Nothing
+        Dim file As IxratroFileObject = Nothing
         Try
+            request.InputStream.CopyTo(body)
             SyncLock m_links
                 If path(0) <> "auth" And request.HttpMethod = "POST" And Not m_tokens.Contains(request.Headers("X-Auth-Token")) Then Throw New Refused(HttpStatusCode.Unauthorized)
                 Select Case path(0)
                     Case "auth"
-                        result = signIn(read(Of Dictionary(Of String, String))(request))
+                        result = signIn(read(Of Dictionary(Of String, String))(body))
                     Case "upload"
-                        result = store(request.QueryString("name"), request.InputStream)
+                        result = store(request.QueryString("name"), body.ToArray())
                     Case "links"
-                        result = makeLinks(read(Of IxratroExchangeObject)(request), "http://" & request.Url.Authority)
+                        result = makeLinks(read(Of IxratroExchangeObject)(body), "http://" & request.Url.Authority)
                     Case "file"
-                        Dim file As IxratroFileObject = open(path(1), request.QueryString("user")).Files(0)
-                        context.Response.AddHeader("Content-Disposition", "attachment; filename=""" & file.name & """")
-                        Using input As FileStream = IO.File.OpenRead(IO.Path.Combine(m_folder, file.id))
-                            input.CopyTo(context.Response.OutputStream)
-                        End Using
+                        file = open(path(1), request.QueryString("user")).Files(0)
                     Case "collection"
                         Dim link As Link = open(path(1), request.QueryString("user"))
                         result = New IxratroExchangeObject With {.files = link.Files, .links = link.Links}
@@ -89,7 +92,12 @@ Public Class ShareServer
                         Throw New Refused(HttpStatusCode.NotFound)
                 End Select
             End SyncLock
-            If result IsNot Nothing Then
+            If file IsNot Nothing Then
+                context.Response.AddHeader("Content-Disposition", "attachment; filename=""" & file.name & """")
+                Using input As FileStream = IO.File.OpenRead(IO.Path.Combine(m_folder, file.id))
+                    input.CopyTo(context.Response.OutputStream)
+                End Using
+            Else
                 Dim json As Byte() = Text.Encoding.UTF8.GetBytes(JsonConvert.SerializeObject(result))
                 context.Response.ContentType = "application/json"
                 context.Response.OutputStream.Write(json, 0, json.Length)
@@ -102,10 +110,8 @@ Public Class ShareServer
         context.Response.Close()
     End Sub
 
-    Private Function read(Of T)(ByVal request As HttpListenerRequest) As T
-        Using reader As New StreamReader(request.InputStream)
-            Return JsonConvert.DeserializeObject(Of T)(reader.ReadToEnd())
-        End Using
+    Private Function read(Of T)(ByVal body As MemoryStream) As T
+        Return JsonConvert.DeserializeObject(Of T)(Text.Encoding.UTF8.GetString(body.ToArray()))
     End Function
 
     Private Function signIn(ByVal form As Dictionary(Of String, String)) As IxratroAuthItem
@@ -118,14 +124,11 @@ Public Class ShareServer
     ''' <summary>
     ''' The size and checksum are those of the bytes received.
     ''' </summary>
-    Private Function store(ByVal name As String, ByVal input As Stream) As uploadMsgBase
-        Dim file As New IxratroFileObject With {.id = Guid.NewGuid().ToString("N"), .name = name}
-        Dim bytes As New MemoryStream()
-        input.CopyTo(bytes)
-        IO.File.WriteAllBytes(IO.Path.Combine(m_folder, file.id), bytes.ToArray())
-        file.size = bytes.Length
+    Private Function store(ByVal name As String, ByVal bytes As Byte()) As uploadMsgBase
+        Dim file As New IxratroFileObject With {.id = Guid.NewGuid().ToString("N"), .name = name, .size = bytes.Length}
+        IO.File.WriteAllBytes(IO.Path.Combine(m_folder, file.id), bytes)
         Using md5 As System.Security.Cryptography.MD5 = System.Security.Cryptography.MD5.Create()
-            file.checksum = BitConverter.ToString(md5.ComputeHash(bytes.ToArray())).Replace("-", "")
+            file.checksum = BitConverter.ToString(md5.ComputeHash(bytes)).Replace("-", "")
         End Using
         m_files.Add(file.id, file)
         Return New uploadMsgBase With {.data = New List(Of IxratroFileObject) From {file}}
