@@ -119,7 +119,6 @@ Public Class UploadQueue
     ''' </summary>
     Private Sub upload(ByVal IxratroAUO As IxratroAsyncUploadObject)
         Try
-            requestCounter += 1
             Dim request As Net.HttpWebRequest = IxratroHelper.createRequest("upload?name=" & Uri.EscapeDataString(IxratroAUO.file.name), My.Settings.uplTimeout)
             request.Method = "POST"
             request.AllowWriteStreamBuffering = False
