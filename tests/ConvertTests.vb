@@ -23,7 +23,7 @@ Public Class ConvertTests
         Assert.Equal(File.ReadAllBytes(a), Fetch(links("a.txt")))
         Assert.Equal(File.ReadAllBytes(b), Fetch(links("b.bin")))
         Assert.Contains("The files are available until " & Now.AddDays(1).ToShortDateString(), mail.HTMLBody)
-        Assert.Contains("src=""cid:" & mail.Attachments(1).PropertyAccessor.GetProperty("http://schemas.microsoft.com/mapi/proptag/0x3712001F") & """", mail.HTMLBody)
+        Assert.Contains("src=""cid:" & mail.Attachments.Last().PropertyAccessor.GetProperty("http://schemas.microsoft.com/mapi/proptag/0x3712001F") & """", mail.HTMLBody)
         Dim collection As String = New IxratroMailHeaderInterface(mail).getBuckets().Single()
         Assert.Contains("<a href=" & collection & ">this collection", mail.HTMLBody)
         Assert.Contains("""b.bin""", Text.Encoding.UTF8.GetString(Fetch(collection)))

@@ -165,34 +165,24 @@ Namespace Microsoft.Office.Interop.Outlook
         End Sub
 
         ' The file is copied into the mail, as Outlook attaches by value.
-        Public Overloads Function Add(ByVal Source As String, Optional ByVal Type As Object = Nothing,
-                                      Optional ByVal Position As Object = Nothing, Optional ByVal DisplayName As Object = Nothing) As Attachment
+        Public Overloads Function Add(ByVal Source As String) As Attachment
             Dim att As New Attachment(Me, Path.GetFileName(Source), File.ReadAllBytes(Source))
-            If DisplayName IsNot Nothing Then att.DisplayName = DisplayName
             SyncLock Me
                 MyBase.Add(att)
             End SyncLock
             Return att
         End Function
-
-        Public Overloads ReadOnly Property Item(ByVal Index As Integer) As Attachment
-            Get
-                Return MyBase.Item(Index - 1)
-            End Get
-        End Property
     End Class
 
     Public Class Attachment
         Private ReadOnly m_parent As Attachments
         Private ReadOnly m_bytes As Byte()
         Public ReadOnly Property FileName As String
-        Public Property DisplayName As String
         Public ReadOnly Property PropertyAccessor As New PropertyAccessor
 
         Friend Sub New(ByVal parent As Attachments, ByVal name As String, ByVal bytes As Byte())
             m_parent = parent
             FileName = name
-            DisplayName = name
             m_bytes = bytes
         End Sub
 
