@@ -118,7 +118,8 @@ Public Class IxratroDocCollection
 
     ''' <summary>
     ''' Runs on a thread-pool thread through BeginInvoke. It queues every item for upload, then
-    ''' loops until each reports hasReferenceId before asking for links.
+    ''' loops until each reports hasReferenceId before asking for links. A failed item is dropped, as
+    ''' in ReqLinks, and with none left no links are asked for.
     ''' </summary>
     Private Sub GetCollectionLinks(ByVal Reference As Object)
         Dim IXRATRODocCol As IxratroDocCollection = Reference
@@ -129,9 +130,14 @@ Public Class IxratroDocCollection
         Dim allChildren As Boolean
         Do
             allChildren = True
-            For Each kvp In IXRATRODocCol.Collection
-                allChildren = allChildren And kvp.Value.hasReferenceId
+            For Each kvp In IXRATRODocCol.Collection.ToList()
+                If kvp.Value.status = IxratroEnums.GTransferStatus.failed Then
+                    IXRATRODocCol.Collection.Remove(kvp.Key)
+                Else
+                    allChildren = allChildren And kvp.Value.hasReferenceId
+                End If
             Next
+            If IXRATRODocCol.Collection.Count = 0 Then Exit Sub
         Loop While (allChildren = False)
         Dim WEO As IxratroExchangeObject = IxratroHelper.GetLinks(Me.Collection, 3600)
 

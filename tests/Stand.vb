@@ -73,7 +73,7 @@ Module Stand
             If found(Until) Then Return Until
             Threading.Thread.Sleep(100)
         Next
-        Throw New TimeoutException("still " & Until.ToString())
+        Throw New TimeoutException("still " & Convert.ToString(Until))
     End Function
 
     ''' <summary>

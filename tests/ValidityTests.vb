@@ -28,15 +28,25 @@ Public Class ValidityTests
     End Sub
 
     <Fact>
-    Public Sub ConvertAttachmentsSendsTheMailWithLinksValidOneHour()
+    Public Sub ConvertAttachmentsSendsTheMailWithLinksForTheFilesThatUploaded()
         SignIn()
-        Dim a As String = NewFile("hour.txt", 70)
-        Run("open bob@example.org | One hour | Hello | html | " & a)
+        Dim lost As String = NewFile("lost.txt", 50), a As String = NewFile("hour.txt", 70)
+        Run("open bob@example.org | One hour | Hello | html | " & lost & ";" & a)
+        ' The first upload reaches a listener that drops it; the second reaches the service.
+        Dim listener As New Sockets.TcpListener(IPAddress.Loopback, 0)
+        listener.Start()
+        Dim address As String = MySettings.Default.host
+        MySettings.Default.host = "127.0.0.1:" & CType(listener.LocalEndpoint, IPEndPoint).Port
         OnUi(Sub() Globals.ThisAddIn.getWrapperFromInspector(Host.Window).convertAttachments()).Wait()
+        Dim dropped As Sockets.TcpClient = listener.AcceptTcpClient()
+        MySettings.Default.host = address
+        dropped.Close()
+        listener.Stop()
         Dim mail = WaitSent("One hour")
         Dim link As String = Text.RegularExpressions.Regex.Match(mail.HTMLBody, "<a href=(\S+)>hour.txt \[").Groups(1).Value
         Assert.Equal(IO.File.ReadAllBytes(a), Fetch(link))
         Assert.DoesNotContain("hour.txt", AttachmentNames(mail))
+        Assert.Contains("lost.txt", AttachmentNames(mail))
     End Sub
 
     <Fact>
