@@ -139,7 +139,7 @@ Public Class IxratroDocCollection
             Next
             If IXRATRODocCol.Collection.Count = 0 Then Exit Sub
         Loop While (allChildren = False)
-        Dim WEO As IxratroExchangeObject = IxratroHelper.GetLinks(Me.Collection, 3600)
+        Dim WEO As IxratroExchangeObject = IxratroHelper.GetLinks(Me.Collection, m_validity)
 
         IXRATRODocCol.m_CollectionLink = WEO.collectionLink
         For Each kvp In Me.Collection

@@ -28,10 +28,12 @@ Public Class ValidityTests
     End Sub
 
     <Fact>
-    Public Sub ConvertAttachmentsSendsTheMailWithLinksForTheFilesThatUploaded()
+    Public Sub ConvertAttachmentsSendsTheMailWithLinksOfItsValidityForTheFilesThatUploaded()
         SignIn()
-        Dim lost As String = NewFile("lost.txt", 50), a As String = NewFile("hour.txt", 70)
-        Run("open bob@example.org | One hour | Hello | html | " & lost & ";" & a)
+        Dim lost As String = NewFile("lost.txt", 50), a As String = NewFile("today.txt", 70)
+        Run("open bob@example.org | Today | Hello | html | " & lost & ";" & a)
+        Dim ribbon As MyRibbon = Host.Ribbon
+        OnUi(Sub() ribbon.OnValidityChange(New RibbonControl("editValidity", Host.Window), "0")).Wait()
         ' The first upload reaches a listener that drops it; the second reaches the service.
         Dim listener As New Sockets.TcpListener(IPAddress.Loopback, 0)
         listener.Start()
@@ -42,10 +44,11 @@ Public Class ValidityTests
         MySettings.Default.host = address
         dropped.Close()
         listener.Stop()
-        Dim mail = WaitSent("One hour")
-        Dim link As String = Text.RegularExpressions.Regex.Match(mail.HTMLBody, "<a href=(\S+)>hour.txt \[").Groups(1).Value
-        Assert.Equal(IO.File.ReadAllBytes(a), Fetch(link))
-        Assert.DoesNotContain("hour.txt", AttachmentNames(mail))
+        Dim mail = WaitSent("Today")
+        Dim link As String = Text.RegularExpressions.Regex.Match(mail.HTMLBody, "<a href=(\S+)>today.txt \[").Groups(1).Value
+        Dim refused = Assert.Throws(Of WebException)(Function() Fetch(link))
+        Assert.Equal(HttpStatusCode.Gone, CType(refused.Response, HttpWebResponse).StatusCode)
+        Assert.DoesNotContain("today.txt", AttachmentNames(mail))
         Assert.Contains("lost.txt", AttachmentNames(mail))
     End Sub
 
