@@ -171,12 +171,29 @@ Public Class IxratroDocCollection
     End Sub
 
     ''' <summary>
+    ''' Ends the request for links that the callback completes. A failure is shown and gives False,
+    ''' so the mail is neither changed nor sent.
+    ''' </summary>
+    Private Function linksReceived(ByVal IAR As IAsyncResult) As Boolean
+        Try
+            CType(CType(IAR, Runtime.Remoting.Messaging.AsyncResult).AsyncDelegate, populateLinks).EndInvoke(IAR)
+            Return True
+        Catch ex As Net.WebException
+            MsgBox(If(ex.Response Is Nothing, My.Resources.IxratroRessources.webException, My.Resources.IxratroRessources.webAuthException))
+        Catch ex As Exception
+            MsgBox(My.Resources.IxratroRessources.sysException & " " & ex.Message)
+        End Try
+        Return False
+    End Function
+
+    ''' <summary>
     ''' Only the first item's mail is changed. It gets the logo header and a single
     ''' shared-collection link, is tagged with the link and secured flag, and is then sent.
     ''' </summary>
-    Public Sub InsertCollectionLink()
+    Public Sub InsertCollectionLink(ByVal IAR As IAsyncResult)
         If Collection.Count = 0 Then Exit Sub
         IxratroHelper.setLanguage()
+        If Not linksReceived(IAR) Then Exit Sub
         Dim firstKvp As KeyValuePair(Of Guid, IxratroAsyncUploadObject) = Collection.First()
         Dim cid As String = IxratroHelper.getLogoCid(firstKvp.Value.mailItem)
         Dim link As String = CollectionLink
@@ -202,9 +219,10 @@ Public Class IxratroDocCollection
         mailHeader.addBucket(link, m_secured)
         Globals.ThisAddIn.sendPendingMail(firstKvp.Value.mailItem)
     End Sub
-    Public Sub InsertCollectionLinks()
+    Public Sub InsertCollectionLinks(ByVal IAR As IAsyncResult)
         If Collection.Count = 0 Then Exit Sub
         IxratroHelper.setLanguage()
+        If Not linksReceived(IAR) Then Exit Sub
         Dim header As String
         Dim link As String = CollectionLink
         ' The shown expiry is the local time now plus validity seconds. For example, a validity of

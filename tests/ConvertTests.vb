@@ -72,4 +72,26 @@ Public Class ConvertTests
         Assert.False(IsSent("Convert stalled"))
         Assert.Contains("big.bin", AttachmentNames(Host.Window.CurrentItem))
     End Sub
+
+    <Fact>
+    Public Sub RefusedLinksAreShownAndTheMailIsNotSent()
+        SignIn()
+        Dim a As String = NewFile("refused.txt", 30)
+        Run("open bob@example.org | Links given | Hello | html | " & a)
+        Run("click BtnConvert")
+        WaitSent("Links given")
+        ' The same file is not uploaded again: only its links are asked for, once the sign-in has expired.
+        Dim token As String = MySettings.Default.authToken
+        MySettings.Default.authToken = "expired"
+        Try
+            Run("open bob@example.org | Links refused | Hello | html | " & a)
+            Run("click BtnConvert")
+            WaitWindow("The file-sharing service refused the request.")
+            Run("press OK")
+        Finally
+            MySettings.Default.authToken = token
+        End Try
+        Assert.False(IsSent("Links refused"))
+        Assert.Contains("refused.txt", AttachmentNames(Host.Window.CurrentItem))
+    End Sub
 End Class
