@@ -13,6 +13,8 @@ Public Class IxratroDocCollection
     Private m_isUploading As Boolean
 
 
+    ' Held locked wherever it is read or changed here: the link workers change it while the ribbon
+    ' reads the totals.
     Private m_Collection As Dictionary(Of Guid, IxratroAsyncUploadObject) = New Dictionary(Of Guid, IxratroAsyncUploadObject)
     Private m_CollectionLinks As Dictionary(Of Guid, String) = New Dictionary(Of Guid, String)
     Private m_CollectionLink As String
@@ -28,18 +30,22 @@ Public Class IxratroDocCollection
             ' The field is reset and summed again on every read. This includes the running total
             ' that Add keeps in m_totalBytesToUpload.
             m_totalBytesUploaded = 0
-            For Each kvp In Collection
-                m_totalBytesUploaded += kvp.Value.bytesUploaded
-            Next
+            SyncLock m_Collection
+                For Each kvp In Collection
+                    m_totalBytesUploaded += kvp.Value.bytesUploaded
+                Next
+            End SyncLock
             Return m_totalBytesUploaded
         End Get
     End Property
     Public ReadOnly Property totalBytesToUpload() As UInt32
         Get
             m_totalBytesToUpload = 0
-            For Each kvp In Collection
-                m_totalBytesToUpload += kvp.Value.bytesSize
-            Next
+            SyncLock m_Collection
+                For Each kvp In Collection
+                    m_totalBytesToUpload += kvp.Value.bytesSize
+                Next
+            End SyncLock
             Return m_totalBytesToUpload
         End Get
     End Property
@@ -112,8 +118,10 @@ Public Class IxratroDocCollection
 
     Public Sub Add(ByVal IxratroAUO As IxratroAsyncUploadObject)
         ' Dictionary.Add throws ArgumentException if an item with the same Id is already present.
-        m_Collection.Add(IxratroAUO.Id, IxratroAUO)
-        m_totalBytesToUpload = m_totalBytesToUpload + IxratroAUO.bytesSize
+        SyncLock m_Collection
+            m_Collection.Add(IxratroAUO.Id, IxratroAUO)
+            m_totalBytesToUpload = m_totalBytesToUpload + IxratroAUO.bytesSize
+        End SyncLock
     End Sub
 
     ''' <summary>
@@ -132,7 +140,9 @@ Public Class IxratroDocCollection
             allChildren = True
             For Each kvp In IXRATRODocCol.Collection.ToList()
                 If kvp.Value.status = IxratroEnums.GTransferStatus.failed Then
-                    IXRATRODocCol.Collection.Remove(kvp.Key)
+                    SyncLock IXRATRODocCol.Collection
+                        IXRATRODocCol.Collection.Remove(kvp.Key)
+                    End SyncLock
                 Else
                     allChildren = allChildren And kvp.Value.hasReferenceId
                 End If
@@ -297,12 +307,14 @@ Public Class IxratroDocCollection
     ''' enumeration order wins, and Nothing means no match.
     ''' </summary>
     Private Function Match(ByVal IxratroAUO As IxratroAsyncUploadObject) As IxratroAsyncUploadObject
-        For Each kvp As KeyValuePair(Of Guid, IxratroAsyncUploadObject) In Collection
-            Dim myIxratroAUO As IxratroAsyncUploadObject = kvp.Value
-            If myIxratroAUO.file.checksum = IxratroAUO.file.checksum And myIxratroAUO.file.size = IxratroAUO.file.size And myIxratroAUO.file.name = IxratroAUO.file.name Then
-                Return myIxratroAUO
-            End If
-        Next
+        SyncLock m_Collection
+            For Each kvp As KeyValuePair(Of Guid, IxratroAsyncUploadObject) In Collection
+                Dim myIxratroAUO As IxratroAsyncUploadObject = kvp.Value
+                If myIxratroAUO.file.checksum = IxratroAUO.file.checksum And myIxratroAUO.file.size = IxratroAUO.file.size And myIxratroAUO.file.name = IxratroAUO.file.name Then
+                    Return myIxratroAUO
+                End If
+            Next
+        End SyncLock
         Return Nothing
     End Function
     Public Sub DispLinks(ByVal IxratroDC As IxratroDocCollection)
@@ -356,8 +368,12 @@ Public Class IxratroDocCollection
                 End If
             Next
             For Each id As Guid In idToRemove
-                IXRATRODocCol.Collection.Remove(id)
-                Collection.Remove(id)
+                SyncLock IXRATRODocCol.Collection
+                    IXRATRODocCol.Collection.Remove(id)
+                End SyncLock
+                SyncLock m_Collection
+                    Collection.Remove(id)
+                End SyncLock
             Next
             If IXRATRODocCol.Collection.Count = 0 Then Exit Sub
             ' Polls every 100 ms until every remaining item has a reference id.
@@ -381,24 +397,30 @@ Public Class IxratroDocCollection
     ''' </summary>
     Public Function getMailItemTotalBytesLeftToUpload(ByVal mItem As Outlook.MailItem) As UInt32
         Dim totalBytes As UInt32 = 0
-        For Each kvp As KeyValuePair(Of Guid, IxratroAsyncUploadObject) In Collection
-            If Not kvp.Value.hasReferenceId And kvp.Value.mailItem.Equals(mItem) Then totalBytes += kvp.Value.bytesLeft
-        Next
+        SyncLock m_Collection
+            For Each kvp As KeyValuePair(Of Guid, IxratroAsyncUploadObject) In Collection
+                If Not kvp.Value.hasReferenceId And kvp.Value.mailItem.Equals(mItem) Then totalBytes += kvp.Value.bytesLeft
+            Next
+        End SyncLock
         Return totalBytes
     End Function
     Public Function getMailItemTotalBytesUploaded(ByVal mItem As Outlook.MailItem) As UInt32
         Dim totalBytes As UInt32 = 0
-        For Each kvp As KeyValuePair(Of Guid, IxratroAsyncUploadObject) In Collection
-            If Not kvp.Value.hasReferenceId And kvp.Value.mailItem.Equals(mItem) Then totalBytes += kvp.Value.bytesUploaded
-        Next
+        SyncLock m_Collection
+            For Each kvp As KeyValuePair(Of Guid, IxratroAsyncUploadObject) In Collection
+                If Not kvp.Value.hasReferenceId And kvp.Value.mailItem.Equals(mItem) Then totalBytes += kvp.Value.bytesUploaded
+            Next
+        End SyncLock
         Return totalBytes
     End Function
 
     Public Function getMailItemTotalBytesToUpload(ByVal mItem As Outlook.MailItem) As UInt32
         Dim totalBytes As UInt32 = 0
-        For Each kvp As KeyValuePair(Of Guid, IxratroAsyncUploadObject) In Collection
-            If Not kvp.Value.hasReferenceId And kvp.Value.mailItem.Equals(mItem) Then totalBytes += kvp.Value.bytesSize
-        Next
+        SyncLock m_Collection
+            For Each kvp As KeyValuePair(Of Guid, IxratroAsyncUploadObject) In Collection
+                If Not kvp.Value.hasReferenceId And kvp.Value.mailItem.Equals(mItem) Then totalBytes += kvp.Value.bytesSize
+            Next
+        End SyncLock
         Return totalBytes
     End Function
 
@@ -415,23 +437,27 @@ Public Class IxratroDocCollection
     ''' </summary>
     Public Sub removeMailItemObjects(ByVal mItem As Outlook.MailItem)
         Dim Keys As New List(Of Guid)
-        For Each kvp As KeyValuePair(Of Guid, IxratroAsyncUploadObject) In Collection
-            If kvp.Value.mailItem.Equals(mItem) Then
-                Keys.Add(kvp.Key)
-                kvp.Value.status = IxratroEnums.GTransferStatus.nonInitialised
-            End If
-        Next
-        For Each guid As Guid In Keys
-            Collection.Remove(guid)
-        Next
+        SyncLock m_Collection
+            For Each kvp As KeyValuePair(Of Guid, IxratroAsyncUploadObject) In Collection
+                If kvp.Value.mailItem.Equals(mItem) Then
+                    Keys.Add(kvp.Key)
+                    kvp.Value.status = IxratroEnums.GTransferStatus.nonInitialised
+                End If
+            Next
+            For Each guid As Guid In Keys
+                Collection.Remove(guid)
+            Next
+        End SyncLock
     End Sub
     ''' <summary>
     ''' True while any item of this mail still lacks a reference id.
     ''' </summary>
     Public Function hasOngoingUpload(ByVal mItem As Outlook.MailItem) As Boolean
-        For Each kvp As KeyValuePair(Of Guid, IxratroAsyncUploadObject) In Collection
-            If Not kvp.Value.hasReferenceId And kvp.Value.mailItem.Equals(mItem) Then Return True
-        Next
+        SyncLock m_Collection
+            For Each kvp As KeyValuePair(Of Guid, IxratroAsyncUploadObject) In Collection
+                If Not kvp.Value.hasReferenceId And kvp.Value.mailItem.Equals(mItem) Then Return True
+            Next
+        End SyncLock
         Return False
     End Function
 
