@@ -34,6 +34,8 @@ Public Class RibbonProgressBar
         End Get
     End Property
     Private m_isStarted As Boolean
+    ' Stands for the worker that start queued last; an earlier worker that sees another stops.
+    Private m_worker As Object
     Public Property isStarted() As Boolean
         Set(ByVal value As Boolean)
             Me.m_isStarted = value
@@ -84,7 +86,8 @@ Public Class RibbonProgressBar
         ' Only one worker is queued; calling start while the bar is running does nothing.
         If Me.isStarted = False Then
             Me.isStarted = True
-            ThreadPool.QueueUserWorkItem(AddressOf display, Me)
+            Me.m_worker = New Object
+            ThreadPool.QueueUserWorkItem(AddressOf display, Me.m_worker)
         End If
     End Sub
 
@@ -94,12 +97,11 @@ Public Class RibbonProgressBar
     End Sub
 
 
-    Private Sub display(ByVal ProgressBarReference As Object)
-        Dim myProgressBar As RibbonProgressBar = DirectCast(ProgressBarReference, RibbonProgressBar)
+    Private Sub display(ByVal worker As Object)
 
-        ' The loop exits at the next check after halt clears the flag, so one more frame step can
-        ' happen.
-        While myProgressBar.isStarted
+        ' The loop exits at the next check after halt clears the flag, or after a later start
+        ' queues another worker, so one more frame step can happen.
+        While Me.isStarted And worker Is Me.m_worker
             Globals.ThisAddIn.appRibbonUI.Invalidate()
 
             If (Me.m_currentPicIndex = Me.m_maxPicIndex) Then
@@ -108,7 +110,7 @@ Public Class RibbonProgressBar
                 Me.m_currentPicIndex = Me.m_currentPicIndex + 1
             End If
 
-            Thread.Sleep(myProgressBar.shift)
+            Thread.Sleep(Me.shift)
 
         End While
 

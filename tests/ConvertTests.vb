@@ -94,4 +94,37 @@ Public Class ConvertTests
         Assert.False(IsSent("Links refused"))
         Assert.Contains("refused.txt", AttachmentNames(Host.Window.CurrentItem))
     End Sub
+
+    ''' <summary>
+    ''' Counts the invalidations that reach it in place of the window's ribbon.
+    ''' </summary>
+    Private Class CountingRibbon
+        Implements Microsoft.Office.Core.IRibbonUI
+        Public Count As Integer
+
+        Public Sub Invalidate() Implements Microsoft.Office.Core.IRibbonUI.Invalidate
+            Threading.Interlocked.Increment(Count)
+        End Sub
+    End Class
+
+    <Fact>
+    Public Sub TheProgressBarStartedAgainAtOnceRunsOneWorker()
+        Run("open")
+        Dim bar As RibbonProgressBar = Globals.ThisAddIn.progressBar
+        Until(Function() bar.isStarted Or Globals.ThisAddIn.progressBar2.isStarted, Function(running) Not running)
+        Dim ribbon As Microsoft.Office.Core.IRibbonUI = Globals.ThisAddIn.appRibbonUI
+        Dim counting As New CountingRibbon
+        Globals.ThisAddIn.appRibbonUI = counting
+        Try
+            bar.start()
+            bar.halt()
+            bar.start()
+            Threading.Thread.Sleep(1000)
+            bar.halt()
+        Finally
+            Globals.ThisAddIn.appRibbonUI = ribbon
+        End Try
+        ' One worker steps every 41 ms, about 25 times a second; two would step about 50 times.
+        Assert.InRange(counting.Count, 2, 36)
+    End Sub
 End Class
