@@ -105,8 +105,9 @@ Public Class MyRibbon
     Public Sub GetAutoStatus(ByVal control As Microsoft.Office.Core.IRibbonControl, ByRef returnedVal As Boolean)
         If Globals.ThisAddIn.autoReplace = 1 Then
             returnedVal = True
+        Else
+            returnedVal = False
         End If
-        returnedVal = False
     End Sub
 
     Public Sub SetAutoStatus(ByVal control As Microsoft.Office.Core.IRibbonControl, _
