@@ -70,25 +70,25 @@ Public Class MyRibbon
     Public Function GetImage(ByVal control As Microsoft.Office.Core.IRibbonControl) As Object
         Select Case control.Id
             Case "BtnCreateGalleryClick"
-                Return New System.Drawing.Bitmap(My.Resources.IxratroRessources.doc_email)
+                Return My.Resources.IxratroRessources.doc_email
 
             Case "BtnAttachFiles"
-                Return New System.Drawing.Bitmap(My.Resources.IxratroRessources.doc_email)
+                Return My.Resources.IxratroRessources.doc_email
 
             Case "BtnCreateSecuredGalleryClick"
-                Return New System.Drawing.Bitmap(My.Resources.IxratroRessources.IxratroPadlock)
+                Return My.Resources.IxratroRessources.IxratroPadlock
 
             Case "BtnAccessOptions"
-                Return New System.Drawing.Bitmap(My.Resources.IxratroRessources.stack_small)
+                Return My.Resources.IxratroRessources.stack_small
 
             Case "BtnConnect"
-                Return New System.Drawing.Bitmap(My.Resources.IxratroRessources.upload_icon)
+                Return My.Resources.IxratroRessources.upload_icon
 
             Case "BtnGetMsgBack"
-                Return New System.Drawing.Bitmap(My.Resources.IxratroRessources.black_gears_smaller)
+                Return My.Resources.IxratroRessources.black_gears_smaller
 
             Case Else
-                Return New System.Drawing.Bitmap(My.Resources.IxratroRessources.IxratroIcon)
+                Return My.Resources.IxratroRessources.IxratroIcon
         End Select
     End Function
 
@@ -179,7 +179,7 @@ Public Class MyRibbon
         If Globals.ThisAddIn.progressBar.isStarted And mailItemW.TotalBytesLeftToUpload > 0 Then
             Return Globals.ThisAddIn.progressBar.currentPic
         Else
-            Return New System.Drawing.Bitmap(My.Resources.IxratroRessources.black_gears_smaller)
+            Return My.Resources.IxratroRessources.black_gears_smaller
         End If
     End Function
 
@@ -303,7 +303,7 @@ Public Class MyRibbon
         If Globals.ThisAddIn.progressBar2.isStarted Then
             Return Globals.ThisAddIn.progressBar2.currentPic
         Else
-            Return New System.Drawing.Bitmap(My.Resources.IxratroRessources.black_gears_smaller)
+            Return My.Resources.IxratroRessources.black_gears_smaller
         End If
 
     End Function

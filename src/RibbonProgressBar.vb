@@ -30,7 +30,7 @@ Public Class RibbonProgressBar
     Public ReadOnly Property currentPic() As Bitmap
         Get
             ' Each read loads the frame resource again and returns a new bitmap.
-            Return New Bitmap(CType(My.Resources.IxratroRessources.ResourceManager.GetObject(m_PicList(m_currentPicIndex)), Bitmap))
+            Return CType(My.Resources.IxratroRessources.ResourceManager.GetObject(m_PicList(m_currentPicIndex)), Bitmap)
         End Get
     End Property
     Private m_isStarted As Boolean
