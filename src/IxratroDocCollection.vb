@@ -303,14 +303,15 @@ Public Class IxratroDocCollection
 
     End Sub
     ''' <summary>
-    ''' Two items are the same file only when checksum, size and name all agree. The first match in
-    ''' enumeration order wins, and Nothing means no match.
+    ''' Two items are the same file only when checksum, size and name all agree, and only an item
+    ''' that already has its reference id can be matched. The first match in enumeration order wins,
+    ''' and Nothing means no match.
     ''' </summary>
     Private Function Match(ByVal IxratroAUO As IxratroAsyncUploadObject) As IxratroAsyncUploadObject
         SyncLock m_Collection
             For Each kvp As KeyValuePair(Of Guid, IxratroAsyncUploadObject) In Collection
                 Dim myIxratroAUO As IxratroAsyncUploadObject = kvp.Value
-                If myIxratroAUO.file.checksum = IxratroAUO.file.checksum And myIxratroAUO.file.size = IxratroAUO.file.size And myIxratroAUO.file.name = IxratroAUO.file.name Then
+                If myIxratroAUO.hasReferenceId And myIxratroAUO.file.checksum = IxratroAUO.file.checksum And myIxratroAUO.file.size = IxratroAUO.file.size And myIxratroAUO.file.name = IxratroAUO.file.name Then
                     Return myIxratroAUO
                 End If
             Next

@@ -35,6 +35,12 @@ Public Class ConvertTests
         Run("click BtnConvert")
         Assert.Equal(File.ReadAllBytes(a), Fetch(FileLinks(WaitSent("Convert again").HTMLBody)("a.txt")))
         Assert.Equal(stored, StoredFiles())
+
+        ' A new file attached twice gets a link for each.
+        Dim twice As String = NewFile("twice.txt", 60)
+        Run("open bob@example.org | Convert twice | Hello | html | " & twice & ";" & twice)
+        Run("click BtnConvert")
+        Assert.Equal(2, Regex.Matches(WaitSent("Convert twice").HTMLBody, ">twice.txt \[").Count)
     End Sub
 
     <Fact>
