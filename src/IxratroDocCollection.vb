@@ -188,10 +188,8 @@ Public Class IxratroDocCollection
         Try
             CType(CType(IAR, Runtime.Remoting.Messaging.AsyncResult).AsyncDelegate, populateLinks).EndInvoke(IAR)
             Return True
-        Catch ex As Net.WebException
-            MsgBox(If(ex.Response Is Nothing, My.Resources.IxratroRessources.webException, My.Resources.IxratroRessources.webAuthException))
         Catch ex As Exception
-            MsgBox(My.Resources.IxratroRessources.sysException & " " & ex.Message)
+            IxratroHelper.showFailure(ex)
         End Try
         Return False
     End Function

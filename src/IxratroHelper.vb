@@ -85,9 +85,21 @@ Public Module IxratroHelper
             Globals.ThisAddIn.authenticated = True
         Catch ex As WebException
             Globals.ThisAddIn.authenticated = False
-            MsgBox(If(ex.Response Is Nothing, My.Resources.IxratroRessources.webException, My.Resources.IxratroRessources.webAuthException))
+            showFailure(ex)
         End Try
         Globals.ThisAddIn.appRibbonUI.Invalidate()
+    End Sub
+
+    ''' <summary>
+    ''' Tells what went wrong with a call to the service: that it can't be reached, that it refused,
+    ''' or any other error with its message.
+    ''' </summary>
+    Friend Sub showFailure(ByVal ex As Exception)
+        If TypeOf ex Is WebException Then
+            MsgBox(If(CType(ex, WebException).Response Is Nothing, My.Resources.IxratroRessources.webException, My.Resources.IxratroRessources.webAuthException))
+        Else
+            MsgBox(My.Resources.IxratroRessources.sysException & " " & ex.Message)
+        End If
     End Sub
 
     ''' <summary>
@@ -136,10 +148,8 @@ Public Module IxratroHelper
             For Each file As String In files
                 mItem.Attachments.Add(file)
             Next
-        Catch ex As WebException
-            MsgBox(If(ex.Response Is Nothing, My.Resources.IxratroRessources.webException, My.Resources.IxratroRessources.webAuthException))
         Catch ex As Exception
-            MsgBox(My.Resources.IxratroRessources.sysException & " " & ex.Message)
+            showFailure(ex)
         Finally
             Globals.ThisAddIn.progressBar2.halt()
         End Try
