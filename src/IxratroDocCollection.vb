@@ -357,10 +357,10 @@ Public Class IxratroDocCollection
         Do
             allChildren = True
             For Each kvp In IXRATRODocCol.Collection
-                ' Items with status 5 are dropped from both collections and are not waited for. If
+                ' Failed items are dropped from both collections and are not waited for. If
                 ' none remain, the method returns early, and InsertCollectionLinks then exits on
                 ' the empty collection.
-                If kvp.Value.status = 5 Then
+                If kvp.Value.status = IxratroEnums.GTransferStatus.failed Then
                     idToRemove.Add(kvp.Value.Id)
                 Else
                     allChildren = allChildren And kvp.Value.hasReferenceId
