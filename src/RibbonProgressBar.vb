@@ -74,8 +74,7 @@ Public Class RibbonProgressBar
         Next
 
         Me.m_currentPicIndex = 0
-        ' This must equal the frame count minus one, or currentPic indexes past the list.
-        Me.m_maxPicIndex = 11
+        Me.m_maxPicIndex = Me.m_PicList.Count - 1
         Me.m_controlId = ctrlId
         Me.speed = 2
 
