@@ -2,7 +2,6 @@ Imports Microsoft.Office.Tools.Ribbon
 Imports Microsoft.Office.Core
 Imports System.Windows.Forms
 Imports System.Runtime.InteropServices
-Imports System.Text.RegularExpressions
 Imports Microsoft.Office.Interop
 Imports System.Threading
 Imports System.Runtime.CompilerServices
@@ -196,8 +195,6 @@ Public Class MyRibbon
     Public Sub OnValidityChange(ByVal control As Microsoft.Office.Core.IRibbonControl, ByVal [text] As [String])
         Dim insp As Outlook.Inspector = DirectCast(control.Context, Outlook.Inspector)
         Dim mailItemW As MailItemWrapper = Globals.ThisAddIn.getWrapperFromInspector(insp)
-        Dim reg As New Regex("\d+")
-        Dim mch As Match = reg.Match([text])
         Dim res As UInteger
         ' Negative, non-numeric or too-large text fails TryParse and only shows an alert, leaving
         ' validity as it was. Days are stored as seconds: 3 days gives 259200.
