@@ -92,7 +92,7 @@ Public Class MyRibbon
     End Function
 
     'THE CONVERT BUTTON IMAGE AND THE CONVERTBUTTON LABEL
-    Public Function GetLabel(ByVal control As Microsoft.Office.Core.IRibbonControl) As [String]
+    Public Function GetLabel(ByVal control As Microsoft.Office.Core.IRibbonControl) As String
         Dim insp As Outlook.Inspector = DirectCast(control.Context, Outlook.Inspector)
         ' Each inspector maps to its own wrapper, so upload state, validity and auto-convert are
         ' kept per message window.
@@ -157,7 +157,7 @@ Public Class MyRibbon
         Dim mailItemW As MailItemWrapper = Globals.ThisAddIn.getWrapperFromInspector(insp)
         mailItemW.createSecuredGallery()
     End Sub
-    Public Function GetLabelCollection(ByVal control As Microsoft.Office.Core.IRibbonControl) As [String]
+    Public Function GetLabelCollection(ByVal control As Microsoft.Office.Core.IRibbonControl) As String
         Dim insp As Outlook.Inspector = DirectCast(control.Context, Outlook.Inspector)
         Dim mailItemW As MailItemWrapper = Globals.ThisAddIn.getWrapperFromInspector(insp)
         ' The label has two lines: the percentage, then the bytes still to upload.
@@ -182,7 +182,7 @@ Public Class MyRibbon
         End If
     End Function
 
-    Public Function GetBtnConvertLabel(ByVal control As Microsoft.Office.Core.IRibbonControl) As [String]
+    Public Function GetBtnConvertLabel(ByVal control As Microsoft.Office.Core.IRibbonControl) As String
         Dim insp As Outlook.Inspector = DirectCast(control.Context, Outlook.Inspector)
         Dim mailItemW As MailItemWrapper = Globals.ThisAddIn.getWrapperFromInspector(insp)
         If Globals.ThisAddIn.progressBar.isStarted And mailItemW.TotalBytesLeftToUpload > 0 Then
@@ -192,20 +192,20 @@ Public Class MyRibbon
         End If
     End Function
     'Change the validity of a doc
-    Public Sub OnValidityChange(ByVal control As Microsoft.Office.Core.IRibbonControl, ByVal [text] As [String])
+    Public Sub OnValidityChange(ByVal control As Microsoft.Office.Core.IRibbonControl, ByVal text As String)
         Dim insp As Outlook.Inspector = DirectCast(control.Context, Outlook.Inspector)
         Dim mailItemW As MailItemWrapper = Globals.ThisAddIn.getWrapperFromInspector(insp)
         Dim res As UInteger
         ' Negative, non-numeric or too-large text fails TryParse and only shows an alert, leaving
         ' validity as it was. Days are stored as seconds: 3 days gives 259200.
-        If UInteger.TryParse([text], res) Then
+        If UInteger.TryParse(text, res) Then
             mailItemW.validity = res * 86400
         Else
             MsgBox(My.Resources.IxratroRessources.alertNumber)
         End If
     End Sub
 
-    Public Function GetTextValidity(ByVal control As Microsoft.Office.Core.IRibbonControl) As [String]
+    Public Function GetTextValidity(ByVal control As Microsoft.Office.Core.IRibbonControl) As String
         Dim insp As Outlook.Inspector = DirectCast(control.Context, Outlook.Inspector)
         Dim mailItemW As MailItemWrapper = Globals.ThisAddIn.getWrapperFromInspector(insp)
         ' This is floating division, so partial days show as fractions: 129600 seconds shows as
@@ -248,7 +248,7 @@ Public Class MyRibbon
             End Select
         End If
     End Function
-    Public Function GetLabels(ByVal control As IRibbonControl) As [String]
+    Public Function GetLabels(ByVal control As IRibbonControl) As String
         Select Case control.Id
             Case "BtnConnect"
                 Return My.Resources.IxratroRessources.BtnConnectLabel
@@ -315,7 +315,7 @@ Public Class MyRibbon
         Dim resourceNames() As String = asm.GetManifestResourceNames()
         Dim i As Integer
         For i = 0 To resourceNames.Length - 1
-            If [String].Compare(resourceName, resourceNames(i), StringComparison.OrdinalIgnoreCase) = 0 Then
+            If String.Compare(resourceName, resourceNames(i), StringComparison.OrdinalIgnoreCase) = 0 Then
                 ' Using disposes the reader after the first match is read, so later names are
                 ' never checked.
                 Using resourceReader As IO.StreamReader = New IO.StreamReader(asm.GetManifestResourceStream(resourceNames(i)))
