@@ -218,9 +218,7 @@ Public Class IxratroDocCollection
         If mItem.BodyFormat = Outlook.OlBodyFormat.olFormatHTML Then
             mItem.HTMLBody = header + subHeader + mItem.HTMLBody
         Else
-            ' AppendLine on an empty StringBuilder yields Environment.NewLine.
-            Dim newLine As String = New Text.StringBuilder().AppendLine().ToString
-            mItem.Body = mItem.Body + newLine + link
+            mItem.Body = mItem.Body + Environment.NewLine + link
         End If
         firstKvp = Collection.First()
         Dim mailHeader As New IxratroMailHeaderInterface(firstKvp.Value.mailItem)
@@ -247,8 +245,7 @@ Public Class IxratroDocCollection
         ' links are added.
         If Not Collection.First().Value.mailItem.BodyFormat = Outlook.OlBodyFormat.olFormatHTML Then
             Dim textTail As String = "__________________________________________"
-            Dim newLine As String = New Text.StringBuilder().AppendLine().ToString
-            Collection.First.Value.mailItem.Body = textTail + newLine + Collection.First.Value.mailItem.Body
+            Collection.First.Value.mailItem.Body = textTail + Environment.NewLine + Collection.First.Value.mailItem.Body
         End If
 
         ' Each file line is prepended in turn, so the lines appear in reverse enumeration order.
@@ -293,9 +290,8 @@ Public Class IxratroDocCollection
             fileUrl = "<div style='background-color : transparent'><table  cellspacing=""0"" cellpadding=""0"" border=""0""><tr><td width=""32"" align=""center"">|</td><td><a href=" + link + ">" + IxratroAUO.file.name + " [" + IxratroHelper.FormatStorageValue(IxratroAUO.file.size) + "] </a></td></tr></table></div>"
             mItem.HTMLBody = fileUrl + mItem.HTMLBody
         Else
-            Dim newLine As String = New Text.StringBuilder().AppendLine().ToString
             fileUrl = IxratroAUO.file.name + " [" + IxratroHelper.FormatStorageValue(IxratroAUO.file.size) + "] @ "
-            mItem.Body = mItem.Body + newLine + fileUrl + link
+            mItem.Body = mItem.Body + Environment.NewLine + fileUrl + link
         End If
 
 
