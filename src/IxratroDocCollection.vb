@@ -168,16 +168,14 @@ Public Class IxratroDocCollection
         If Collection.Count = 0 Then Exit Sub
         Dim populateCollectionLinks As populateLinks = AddressOf GetCollectionLinks
         Dim AsyncCbk As AsyncCallback = AddressOf InsertCollectionLinks
-        Dim obj As New Object
-        Dim IAR As IAsyncResult = populateCollectionLinks.BeginInvoke(Me, AsyncCbk, obj)
+        populateCollectionLinks.BeginInvoke(Me, AsyncCbk, Nothing)
     End Sub
 
     Public Sub DispCollectionLink()
         If Collection.Count = 0 Then Exit Sub
         Dim populateCollectionLinks As populateLinks = AddressOf GetCollectionLinks
         Dim AsyncCbk As AsyncCallback = AddressOf InsertCollectionLink
-        Dim obj As New Object
-        Dim IAR As IAsyncResult = populateCollectionLinks.BeginInvoke(Me, AsyncCbk, obj)
+        populateCollectionLinks.BeginInvoke(Me, AsyncCbk, Nothing)
     End Sub
 
     ''' <summary>
@@ -316,16 +314,14 @@ Public Class IxratroDocCollection
         If IxratroDC.Collection.Count = 0 Then Exit Sub
         Dim populateCollectionLinks As populateLinks = AddressOf ReqLinks
         Dim AsyncCbk As AsyncCallback = AddressOf IxratroDC.InsertCollectionLinks
-        Dim obj As New Object
-        Dim IAR As IAsyncResult = populateCollectionLinks.BeginInvoke(IxratroDC, AsyncCbk, obj)
+        populateCollectionLinks.BeginInvoke(IxratroDC, AsyncCbk, Nothing)
     End Sub
 
     Public Sub DispLink(ByVal IxratroDC As IxratroDocCollection)
         If IxratroDC.Collection.Count = 0 Then Exit Sub
         Dim populateCollectionLinks As populateLinks = AddressOf ReqLinks
         Dim AsyncCbk As AsyncCallback = AddressOf IxratroDC.InsertCollectionLink
-        Dim obj As New Object
-        Dim IAR As IAsyncResult = populateCollectionLinks.BeginInvoke(IxratroDC, AsyncCbk, obj)
+        populateCollectionLinks.BeginInvoke(IxratroDC, AsyncCbk, Nothing)
     End Sub
 
     ''' <summary>
