@@ -203,7 +203,6 @@ Public Class IxratroDocCollection
         Dim firstKvp As KeyValuePair(Of Guid, IxratroAsyncUploadObject) = Collection.First()
         Dim cid As String = IxratroHelper.getLogoCid(firstKvp.Value.mailItem)
         Dim link As String = CollectionLink
-        firstKvp = Collection.First()
         Dim mItem As Outlook.MailItem = firstKvp.Value.mailItem
 
 
@@ -218,7 +217,6 @@ Public Class IxratroDocCollection
         Else
             mItem.Body = mItem.Body + Environment.NewLine + link
         End If
-        firstKvp = Collection.First()
         Dim mailHeader As New IxratroMailHeaderInterface(firstKvp.Value.mailItem)
         mailHeader.addBucket(link, m_secured)
         Globals.ThisAddIn.sendPendingMail(firstKvp.Value.mailItem)
