@@ -229,9 +229,7 @@ Public Class IxratroDocCollection
         Dim link As String = CollectionLink
         ' The shown expiry is the local time now plus validity seconds. For example, a validity of
         ' 86400 shows tomorrow's date.
-        Dim expirationDate As DateTime = DateTime.Now
-        Dim ts As TimeSpan = TimeSpan.FromSeconds(m_validity)
-        expirationDate = expirationDate.Add(ts)
+        Dim expirationDate As DateTime = DateTime.Now.AddSeconds(m_validity)
         Dim kvpF As KeyValuePair(Of Guid, IxratroAsyncUploadObject) = Collection.First()
         Dim firstCid As String = IxratroHelper.getLogoCid(kvpF.Value.mailItem)
         Dim mailTail As String = "<p class=""MsoNormal""><span style=""font-size:11.0pt""><u></u>&nbsp;<u></u></span></p>"
