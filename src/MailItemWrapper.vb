@@ -243,21 +243,21 @@ Partial Class MailItemWrapper
         ' Outlook collections are 1-based, so the loop runs from 1 to Count inclusive.
         For i As Integer = 1 To oRecips.Count
 
-            Dim tmp As Outlook.Recipient = oRecips.Item(i)
+            Dim oRecip As Outlook.Recipient = oRecips.Item(i)
 
-            If Not tmp Is Nothing Then
+            If Not oRecip Is Nothing Then
 
-                tmp.Resolve()
+                oRecip.Resolve()
 
                 ' One unresolved recipient aborts the whole command before any file is chosen.
-                If Not tmp.Resolved Then
+                If Not oRecip.Resolved Then
 
-                    MsgBox(tmp.Name & ":" & My.Resources.IxratroRessources.unResolvedRecipient)
+                    MsgBox(oRecip.Name & ":" & My.Resources.IxratroRessources.unResolvedRecipient)
                     Return
 
                 End If
 
-                Dim addr As Outlook.AddressEntry = tmp.AddressEntry
+                Dim addr As Outlook.AddressEntry = oRecip.AddressEntry
 
                 If Not addr Is Nothing Then
 

@@ -287,9 +287,9 @@ Public Class MyRibbon
     Public Function GetBtnBackVisible(ByVal control As Microsoft.Office.Core.IRibbonControl) As Object
         Dim insp As Outlook.Inspector = DirectCast(control.Context, Outlook.Inspector)
         Dim oMail As Outlook.MailItem = DirectCast(insp.CurrentItem, Outlook.MailItem)
-        Dim msher As IxratroMailHeaderInterface = New IxratroMailHeaderInterface(oMail)
+        Dim mailHeader As IxratroMailHeaderInterface = New IxratroMailHeaderInterface(oMail)
         ' The button shows only when the mail headers report at least one bucket.
-        If msher.getBucketsNumber > 0 Then
+        If mailHeader.getBucketsNumber > 0 Then
             Return True
         Else
             Return False
